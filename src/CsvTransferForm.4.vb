@@ -100,6 +100,8 @@ Partial Public Class CsvTransferForm
 
 		FncCSV_Data_処理 = True
 		ReDim Preserve gudtTNATZ(intLine)
+		gudtTNATZ(intLine).mintSyoriDate = gintSTART_Date
+		gudtTNATZ(intLine).mintSyoriTime = gintSTART_Time
 
 		Dim astrItem() As String, i As Integer, j As Integer
 
@@ -174,7 +176,7 @@ FncCSV_Data_処理_EXIT:
 		intNull = gudt項目Data(intXml).intNull
 
 		' An empty field compares equal to Nothing. With intNull set it is flagged (Nu); otherwise
-		' nothing is stored for it.
+		' its default (" " or "0") is stored and checked like a read value.
 		If strData = Nothing Then
 			If intNull = 0 Then
 				If intNumeric = 0 Then
@@ -182,6 +184,7 @@ FncCSV_Data_処理_EXIT:
 				Else
 					strData = "0"
 				End If
+				FncFncCSV_Data_Set(intLine, intXml, strData)
 			Else
 				FncFncCSV_Data_Set(intLine, 90, "1")
 				FncFncCSV_Data_Set(intLine, 91, strName & "(Nu)")

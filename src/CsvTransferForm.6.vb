@@ -490,11 +490,10 @@ Partial Public Class CsvTransferForm
     Private Sub subSyohn_Data_Set(ByVal intline As Integer)
 
         ' Only items whose definition flag is KOTEI_BI are overwritten from the product master.
-        ' The supplier is taken from definition slot 6 and only when gintKoteiSiire is
-        ' KOTEIUMU_NASI.
+        ' The supplier is taken from the master only when gintKoteiSiire is KOTEIUMU_NASI.
         With gudtTNATZ(intline)
             If gintKoteiSiire = KOTEIUMU_NASI AndAlso
-                gudt項目Data(6).intFlag = KOTEI_BI Then
+                gudt項目Data(14).intFlag = KOTEI_BI Then
                 .mintSIIRE = gobjSyohn.mudtSYOHN(0).mintSIIRE
             End If
             If gudt項目Data(gintTANTOU).intFlag = KOTEI_BI Then
@@ -580,9 +579,9 @@ Partial Public Class CsvTransferForm
         End With
         ' blnTAX selects the inclusive calculation (subTAXIN) or the exclusive one (subTAXOut).
         If blnTAX Then
-            Return FncTaxSyori(intDATE, intTAXNO, 1, mintHasu, True, decSou)
+            Return FncTaxSyori(intDATE, intTAXNO, intTAXKUBN, mintHasu, True, decSou)
         Else
-            Return FncTaxSyori(intDATE, intTAXNO, 1, mintHasu, False, decSou)
+            Return FncTaxSyori(intDATE, intTAXNO, intTAXKUBN, mintHasu, False, decSou)
         End If
 
     End Function
@@ -792,12 +791,11 @@ Partial Public Class CsvTransferForm
                 drwWork("DKINS") = .mdecDKINS
                 drwWork("UKIN") = .mdecUKIN
                 drwWork("UKINS") = .mdecUKINS
-                ' The totals are unit price times quantity, with no rounding here. For example,
-                ' DKIN 120 and KOSU 3 give DKEI 360.
-                drwWork("DKEI") = .mdecDKIN * .mdecKOSU
-                drwWork("DKEIS") = .mdecDKINS * .mdecKOSU
-                drwWork("UKEI") = .mdecUKIN * .mdecKOSU
-                drwWork("UKEIS") = .mdecUKINS * .mdecKOSU
+                ' The totals are those subDKINUKIN_SYORI settled: read from the file or rebuilt.
+                drwWork("DKEI") = .mdecDKEI
+                drwWork("DKEIS") = .mdecDKEIS
+                drwWork("UKEI") = .mdecUKEI
+                drwWork("UKEIS") = .mdecUKEIS
                 drwWork("SKUBN") = 3
                 drwWork("TNAERR") = intTNAERR
                 drwWork("HINBAN") = .mstrHINBAN

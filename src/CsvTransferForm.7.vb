@@ -307,14 +307,13 @@ Partial Public Class CsvTransferForm
         End If
 
         If Fnc実行処理_Main = True Then
-            ' In an automatic run the form closes instead of showing a message box, so nothing
-            ' waits for user input.
+            ' In an automatic run only the log is written, so nothing waits for user input; the
+            ' caller in Shown closes the form after its own last log line.
             If gblnAutoRun = False Then
                 MsgBox("実行処理を終了しました。")
                 gobjCommDB.psbログ出力("実行処理を終了しました。")
             Else
                 gobjCommDB.psbログ出力("実行処理を終了しました。")
-                Me.Close()
             End If
         Else
             If gblnAutoRun = False Then
@@ -322,7 +321,6 @@ Partial Public Class CsvTransferForm
                 gobjCommDB.psbログ出力("実行中にエラーが発生しました。")
             Else
                 gobjCommDB.psbログ出力("実行中にエラーが発生しました。")
-                Me.Close()
             End If
         End If
         ' The execute key is disabled after every run, whether it succeeded or failed.

@@ -8,5 +8,6 @@ bash "$root/db/start.sh"
 dotnet build "$root/tests/CsvTransfer.Tests/CsvTransfer.Tests.vbproj" -nologo -v q
 out="$root/tests/CsvTransfer.Tests/bin/Debug/net48"
 cp -r "$(ls -d ~/.nuget/packages/nunit.consolerunner/3.16.3/tools)"/. "$out/"
+cp "$root/src/INI/MATE_INI.xml" "$out/INI/"
 cd "$out"
 MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono nunit3-console.exe --inprocess --noresult CsvTransfer.Tests.dll "$@"

@@ -29,16 +29,16 @@ Public MustInherit Class clsMasterBase
     End Sub
 
     ''' <summary>1 行目の列を構造体の同名フィールド (型接頭辞 mint/mlng/mdec/mstr を除く) へ写す。</summary>
-    Protected Shared Function fncRow_To(Of T)(ByVal dtb As DataTable, ByRef udt As T) As Boolean
+    Protected Shared Function fncRow_To(Of T As Structure)(ByVal dtb As DataTable, ByRef udt As T) As Boolean
         If dtb.Rows.Count = 0 Then Return False
-        Dim objBox As Object = udt
+        Dim objBox As ValueType = udt   ' ValueType, not Object: VB would copy an Object-typed box before SetValue
         For Each fld As Reflection.FieldInfo In GetType(T).GetFields()
-            Dim strCol As String = fld.Name.Substring(4)
+            Dim strCol As String = fld.Name.Substring(4).ToLower()
             If dtb.Columns.Contains(strCol) AndAlso Not IsDBNull(dtb.Rows(0)(strCol)) Then
                 fld.SetValue(objBox, Convert.ChangeType(dtb.Rows(0)(strCol), fld.FieldType))
             End If
         Next
-        udt = CType(objBox, T)
+        udt = CType(CType(objBox, Object), T)
         Return True
     End Function
 End Class

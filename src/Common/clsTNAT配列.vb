@@ -9,7 +9,8 @@ Public Class clsTNAT配列
     Public mtrnOracle As NpgsqlTransaction
     Public gintMax As Integer
 
-    Public mintKAISYA(), mintTENPO(), mintHTNO(), mintDENP(), mintSEQ(), mintKUBN(), mintMKUBN() As Integer
+    Public Shadows mintKAISYA() As Integer
+    Public mintTENPO(), mintHTNO(), mintDENP(), mintSEQ(), mintKUBN(), mintMKUBN() As Integer
     Public mintGYO(), mintBGYO(), mintSDATE(), mintSTIME(), mintTANA() As Integer
     Public mlngTANTO() As Long
     Public mintSIIRE(), mintMAKER(), mintBUMON() As Integer

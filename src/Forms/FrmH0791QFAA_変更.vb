@@ -56,7 +56,7 @@ Public Class FrmH0791QFAA_変更
     ''' <summary>欄をカンマで繋ぎ直して定義ファイル (Shift_JIS) へ書き、実行中の定義にする。</summary>
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         dgvDef.EndEdit()
-        Dim objBox As Object = mXml画面定義
+        Dim objBox As ValueType = mXml画面定義     ' ValueType, not Object: VB would copy an Object-typed box before SetValue
         For Each drw As DataGridViewRow In dgvDef.Rows
             Dim intLen As Integer = Split(CStr(mfldDef(drw.Index).GetValue(objBox)), ",").Length
             Dim strPart = Enumerable.Range(1, intLen).Select(Function(i) CStr(drw.Cells(i).Value))
