@@ -33,8 +33,8 @@ Namespace cntFkeyPanel
             Me.Controls.Add(mpbrBar)
             For intI As Integer = 1 To 12
                 Dim btn As New Button
-                btn.SetBounds(4 + (intI - 1) * 84, 46, 80, 50)
-                btn.Font = New Font("MS UI Gothic", 10.0!, FontStyle.Bold)
+                btn.SetBounds(4 + (intI - 1) * 84, 44, 80, 52)
+                btn.Font = New Font("MS UI Gothic", 8.25!, FontStyle.Bold)
                 btn.Tag = intI
                 AddHandler btn.Click, AddressOf subButton_Click
                 AddHandler btn.MouseEnter, Sub(s, e) RaiseEvent cntFkey_Mouse(True, CInt(btn.Tag) + mintShift)

@@ -152,3 +152,27 @@ Friend Module Harness
         Return frm.GetType().GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, args)
     End Function
 End Module
+
+Friend Module FileDialogs
+    ''' <summary>The open or save dialog is up: type the path into its file-name box and confirm (Nothing: cancel).</summary>
+    Public Function FileStep(ByVal strPath As String) As Tuple(Of Func(Of Form, Boolean), Action(Of Form))
+        Return Stp(Function(f) f.GetType().Name = "DialogForm",
+                   Sub(f)
+                       Dim ctl = Flatten(f)
+                       If strPath Is Nothing Then
+                           ctl.OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick()
+                           Exit Sub
+                       End If
+                       ctl.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("(*.")).First().Text = strPath
+                       ctl.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                   End Sub)
+    End Function
+
+    Private Function Flatten(ByVal ctl As Control) As List(Of Control)
+        Dim lst As New List(Of Control) From {ctl}
+        For Each chd As Control In ctl.Controls
+            lst.AddRange(Flatten(chd))
+        Next
+        Return lst
+    End Function
+End Module
