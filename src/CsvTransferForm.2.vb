@@ -157,6 +157,8 @@ Partial Public Class CsvTransferForm
 
         '画面定義フォームのREADメソッドの呼び出し
         Call subXml_画面定義_Read()
+        ' A damaged definition closes the form there; nothing below may touch what FormClosed released.
+        If Me.IsDisposed Then Exit Sub
 
         'ファイル設定
         gstrReadFile = gudt項目Data(201).strDummy & "\" & gudt項目Data(201).strName

@@ -9,7 +9,8 @@ Public Class FrmH0791QFAA_変更
     Public gblnRead_only As Boolean
     Public gblnSetFlag As Boolean
 
-    Friend WithEvents dgvDef As New DataGridView With {.AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .RowHeadersVisible = False}
+    Friend WithEvents dgvDef As New DataGridView With {.AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .RowHeadersVisible = False,
+        .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells}
     Friend WithEvents btnSave As New Button With {.Text = "保存", .Size = New Size(96, 28)}
     Private ReadOnly btnClose As New Button With {.Text = "閉じる", .Size = New Size(96, 28), .DialogResult = DialogResult.Cancel}
     Private ReadOnly mfldDef() As Reflection.FieldInfo = GetType(CsvTransferForm.XmlData).GetFields()
