@@ -13,7 +13,7 @@ Public Class mFrmRptPrint
 
     Private Const PAGE_W As Single = 842, PAGE_H As Single = 595, LINE_H As Single = 14, FONT_PT As Single = 9
     Private Const FONT_FILE As String = "/usr/share/fonts/opentype/ipafont-gothic/ipag.ttf"
-    Private Shared ReadOnly msngColX() As Single = {30, 70, 130, 170, 220, 280, 310, 410, 480}
+    Private Shared ReadOnly msngColX() As Single = {30, 66, 135, 170, 215, 275, 305, 420, 490}
 
     ''' <summary>ページごとの (x, y, 文字) の並び。</summary>
     Private ReadOnly mlstPage As New List(Of List(Of Tuple(Of Single, Single, String)))
@@ -24,7 +24,9 @@ Public Class mFrmRptPrint
         Me.Text = "エラーリスト"
         Me.ClientSize = New Size(1140, 680)
         Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Controls.Add(pnlPage)
+        Dim btnClose As New Button With {.Text = "閉じる", .Dock = DockStyle.Top, .DialogResult = DialogResult.Cancel}
+        Me.Controls.AddRange({pnlPage, btnClose})
+        Me.CancelButton = btnClose
         subLayout()
     End Sub
 
@@ -59,9 +61,8 @@ Public Class mFrmRptPrint
         Next
     End Sub
 
-    ''' <summary>1 ページをポイント単位で描く (画面のビットマップとプリンター共通)。</summary>
+    ''' <summary>1 ページをポイント単位で描く (画面は 72dpi のビットマップ、プリンターは PageUnit Point)。</summary>
     Private Sub subDrawPage(ByVal g As Graphics, ByVal intPage As Integer)
-        g.PageUnit = GraphicsUnit.Point
         Using fnt As New Font("MS UI Gothic", FONT_PT, GraphicsUnit.Point)
             For Each itm In mlstPage(intPage)
                 g.DrawString(itm.Item3, fnt, Brushes.Black, itm.Item1, itm.Item2)
@@ -74,13 +75,14 @@ Public Class mFrmRptPrint
         Select Case gintPrintType
             Case 1
                 For intP As Integer = 0 To mlstPage.Count - 1
-                    Dim bmp As New Bitmap(CInt(PAGE_W * 96 / 72), CInt(PAGE_H * 96 / 72))
-                    bmp.SetResolution(96, 96)
+                    Dim bmp As New Bitmap(CInt(PAGE_W), CInt(PAGE_H))
+                    bmp.SetResolution(72, 72)
                     Using g As Graphics = Graphics.FromImage(bmp)
                         g.Clear(Color.White)
                         subDrawPage(g, intP)
                     End Using
-                    pnlPage.Controls.Add(New PictureBox With {.Image = bmp, .Size = bmp.Size, .BorderStyle = BorderStyle.FixedSingle})
+                    pnlPage.Controls.Add(New PictureBox With {.Image = bmp, .Size = New Size(CInt(PAGE_W * 4 / 3), CInt(PAGE_H * 4 / 3)),
+                                                              .SizeMode = PictureBoxSizeMode.Zoom, .BorderStyle = BorderStyle.FixedSingle})
                 Next
             Case 2
                 subPrint()
@@ -99,6 +101,7 @@ Public Class mFrmRptPrint
             doc.PrintController = New StandardPrintController
             mintPrintPage = 0
             AddHandler doc.PrintPage, Sub(s, e)
+                                          e.Graphics.PageUnit = GraphicsUnit.Point
                                           subDrawPage(e.Graphics, mintPrintPage)
                                           mintPrintPage += 1
                                           e.HasMorePages = mintPrintPage < mlstPage.Count
