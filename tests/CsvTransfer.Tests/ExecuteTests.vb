@@ -77,8 +77,8 @@ Public Class ExecuteTests
         frm.Close()
     End Sub
 
-    <Test>
-    Public Sub F12_RefusesUntilTargetStoresAreSet()
+    ''' <summary>The store is not read from the file: the target stores decide.</summary>
+    Private Shared Sub StoreNotInFile()
         WriteDefinition(Function(d)
                             d.Xml店舗 = Entry("店舗", "0000", "000", "00000", "001", "0000", "0005", "0")
                             d.Xml棚卸日付 = Entry("棚卸日付", "0001", "001", "00001", "001", "0001", "0008", "1")
@@ -87,6 +87,11 @@ Public Class ExecuteTests
                             Return d
                         End Function)
         WriteInput("日付,JAN,数量", "20261201,4900000000002,2")
+    End Sub
+
+    <Test>
+    Public Sub F12_RefusesUntilTargetStoresAreSet()
+        StoreNotInFile()
         Dim frm As New CsvTransferForm
         Dim strMsg As String = Nothing
         Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F10)),
@@ -99,14 +104,7 @@ Public Class ExecuteTests
         frm.Close()
 
         Reset()
-        WriteDefinition(Function(d)
-                            d.Xml店舗 = Entry("店舗", "0000", "000", "00000", "001", "0000", "0005", "0")
-                            d.Xml棚卸日付 = Entry("棚卸日付", "0001", "001", "00001", "001", "0001", "0008", "1")
-                            d.Xml商品 = Entry("商品", "0001", "002", "00000", "001", "0000", "0013", "0")
-                            d.Xml数量 = Entry("数量", "0001", "003", "00000", "001", "0001", "0010", "1")
-                            Return d
-                        End Function)
-        WriteInput("日付,JAN,数量", "20261201,4900000000002,2")
+        StoreNotInFile()
         frm = New CsvTransferForm
         Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F5 Or Keys.Shift)),
               Stp(AddressOf Dialog(Of FrmH0791QFAA_設定), Sub(f) CType(f, FrmH0791QFAA_設定).btn店舗.PerformClick()),
