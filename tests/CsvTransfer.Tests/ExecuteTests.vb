@@ -33,16 +33,25 @@ Public Class ExecuteTests
         Return CLng(Sql("SELECT count(*) FROM " & strTable).Rows(0)(0))
     End Function
 
+    ''' <summary>Shows the form, presses F10, then (after beforeF12) F12, and returns the message box's text.</summary>
+    Private Shared Function ReadAndExecute(ByVal frm As CsvTransferForm, Optional ByVal beforeF12 As Action = Nothing) As String
+        Dim strMsg As String = Nothing
+        Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F10)),
+              Stp(AddressOf Main, Sub(f)
+                                      If beforeF12 IsNot Nothing Then beforeF12()
+                                      Press(frm, Keys.F12)
+                                  End Sub),
+              MsgStep(Sub(s) strMsg = s),
+              Stp(AddressOf Main, Sub(f)
+                                  End Sub))
+        Return strMsg
+    End Function
+
     <Test>
     Public Sub F12_WritesRowsAndFilesAndDeletesInput()
         DefaultInput()
         Dim frm As New CsvTransferForm
-        Dim strMsg As String = Nothing
-        Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F10)),
-              Stp(AddressOf Main, Sub(f) Press(frm, Keys.F12)),
-              MsgStep(Sub(s) strMsg = s),
-              Stp(AddressOf Main, Sub(f)
-                                  End Sub))
+        Dim strMsg As String = ReadAndExecute(frm)
         Assert.That(strMsg, Iz.EqualTo("実行処理を終了しました。"))
         Assert.That({Count("tnatz"), Count("tnapr")}, Iz.EqualTo({3L, 3L}))
         Assert.That({frm.lblSyori_Co.Text, frm.lblTouroku_Co.Text}, Iz.EqualTo({"3", "3"}))
@@ -60,17 +69,11 @@ Public Class ExecuteTests
     Public Sub F12_FailingInsertCommitsNothing()
         DefaultInput()
         Dim frm As New CsvTransferForm
-        Dim strMsg As String = Nothing
-        Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F10)),
-              Stp(AddressOf Main, Sub(f)
-                                      Dim drw = gdtbMain.Rows(gdtbMain.Rows.Count - 1)
-                                      Sql(String.Format("INSERT INTO tnatz (kaisya, tenpo, htno, denp, seq, kubn, mkubn, gyo, bgyo) VALUES (1, {0}, 0, {1}, {2}, {3}, 0, {4}, 0)",
-                                                        drw("TENPO"), drw("DENP"), drw("SEQ"), drw("KUBN"), drw("GYO")))
-                                      Press(frm, Keys.F12)
-                                  End Sub),
-              MsgStep(Sub(s) strMsg = s),
-              Stp(AddressOf Main, Sub(f)
-                                  End Sub))
+        Dim strMsg As String = ReadAndExecute(frm, Sub()
+                                                       Dim drw = gdtbMain.Rows(gdtbMain.Rows.Count - 1)
+                                                       Sql(String.Format("INSERT INTO tnatz (kaisya, tenpo, htno, denp, seq, kubn, mkubn, gyo, bgyo) VALUES (1, {0}, 0, {1}, {2}, {3}, 0, {4}, 0)",
+                                                                         drw("TENPO"), drw("DENP"), drw("SEQ"), drw("KUBN"), drw("GYO")))
+                                                   End Sub)
         Assert.That(strMsg, Iz.EqualTo("実行中にエラーが発生しました。"))
         Assert.That({Count("tnatz"), Count("tnapr")}, Iz.EqualTo({1L, 0L}))
         Assert.That(File.Exists(InputFile), Iz.True)
@@ -93,12 +96,7 @@ Public Class ExecuteTests
     Public Sub F12_RefusesUntilTargetStoresAreSet()
         StoreNotInFile()
         Dim frm As New CsvTransferForm
-        Dim strMsg As String = Nothing
-        Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F10)),
-              Stp(AddressOf Main, Sub(f) Press(frm, Keys.F12)),
-              MsgStep(Sub(s) strMsg = s),
-              Stp(AddressOf Main, Sub(f)
-                                  End Sub))
+        Dim strMsg As String = ReadAndExecute(frm)
         Assert.That(strMsg, Iz.EqualTo("対象店舗が設定されていません。"))
         Assert.That(Count("tnatz"), Iz.EqualTo(0L))
         frm.Close()
