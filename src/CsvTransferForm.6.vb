@@ -661,6 +661,8 @@ Partial Public Class CsvTransferForm
         Dim intChanDenp As Integer
 
         With gudtTNATZ(intLine)
+            .mintSEQ = gudtTNATZ(intLine - 1).mintSEQ
+            .mintPR_SEQ = gudtTNATZ(intLine - 1).mintPR_SEQ
 
             If intLine = 1 Then
                 intChanTenpo = 0
@@ -684,8 +686,6 @@ Partial Public Class CsvTransferForm
                 intChanKubun = gudtTNATZ(intLine - 1).mintKUBN
                 intChanDenp = gudtTNATZ(intLine - 1).mintDENP
             End If
-            .mintSEQ = gudtTNATZ(intLine - 1).mintSEQ
-            .mintPR_SEQ = gudtTNATZ(intLine - 1).mintPR_SEQ
 
             ' When the slip number is generated, it is set to the previous line's value before the
             ' comparison. This stops the generated number from forcing a slip break on every line.

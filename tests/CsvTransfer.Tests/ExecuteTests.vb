@@ -104,6 +104,16 @@ Public Class ExecuteTests
         Reset()
         StoreNotInFile()
         frm = New CsvTransferForm
+        strMsg = SetStoreReadAndExecute(frm)
+        Assert.That(gFrm店舗選択.mintTenpo_Max, Iz.EqualTo(1))
+        Assert.That(strMsg, Iz.EqualTo("実行処理を終了しました。"))
+        Assert.That(Count("tnatz"), Iz.EqualTo(1L))
+        frm.Close()
+    End Sub
+
+    ''' <summary>Shift+F5 → 対象店舗 → the second store checked, then F10 and F12; returns the message box's text.</summary>
+    Private Shared Function SetStoreReadAndExecute(ByVal frm As CsvTransferForm) As String
+        Dim strMsg As String = Nothing
         Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F5 Or Keys.Shift)),
               Stp(AddressOf Dialog(Of FrmH0791QFAA_設定), Sub(f) CType(f, FrmH0791QFAA_設定).btn店舗.PerformClick()),
               Stp(AddressOf Dialog(Of frm店舗選択), Sub(f)
@@ -116,10 +126,26 @@ Public Class ExecuteTests
               MsgStep(Sub(s) strMsg = s),
               Stp(AddressOf Main, Sub(f)
                                   End Sub))
-        Assert.That(gFrm店舗選択.mintTenpo_Max, Iz.EqualTo(1))
-        Assert.That(strMsg, Iz.EqualTo("実行処理を終了しました。"))
-        Assert.That(Count("tnatz"), Iz.EqualTo(1L))
+        Return strMsg
+    End Function
+
+    <Test>
+    Public Sub F12_StoreNotInFile_EachRunTakesItsOwnSeq()
+        StoreNotInFile()
+        Dim frm As New CsvTransferForm
+        Assert.That(SetStoreReadAndExecute(frm), Iz.EqualTo("実行処理を終了しました。"))
         frm.Close()
+        NewSharedObjects()
+        WriteInput("日付,JAN,数量", "20261202,4900000000001,5", "20261202,4900000000003,1")
+        frm = New CsvTransferForm
+        Assert.That(SetStoreReadAndExecute(frm), Iz.EqualTo("実行処理を終了しました。"))
+        frm.Close()
+        Dim dtb As DataTable = Sql("SELECT seq, denp FROM tnatz ORDER BY sdate, gyo")
+        Dim intSeq = dtb.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("seq"))).ToArray()
+        Assert.That(intSeq.Length, Iz.EqualTo(3))
+        Assert.That(intSeq, Has.All.GreaterThan(0))
+        Assert.That(dtb.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("denp"))), Iz.EqualTo(intSeq))
+        Assert.That(intSeq(0), Iz.Not.EqualTo(intSeq(1)))
     End Sub
 
     <Test>

@@ -25,6 +25,11 @@ Friend Module Harness
             Directory.CreateDirectory(Path.Combine(WorkDir, strDir))
         Next
         Sql("DELETE FROM tnatz; DELETE FROM tnapr")
+        NewSharedObjects()
+    End Sub
+
+    ''' <summary>The shared objects made anew, as a fresh start of the program has them.</summary>
+    Public Sub NewSharedObjects()
         For Each fld In GetType(modGlobal).GetFields(BindingFlags.Public Or BindingFlags.Static)
             If fld.IsLiteral OrElse fld.IsInitOnly Then Continue For
             If fld.FieldType.IsClass AndAlso Not fld.FieldType.IsArray AndAlso fld.FieldType IsNot GetType(String) AndAlso fld.FieldType.GetConstructor(Type.EmptyTypes) IsNot Nothing Then
