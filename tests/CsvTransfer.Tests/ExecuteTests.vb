@@ -113,20 +113,14 @@ Public Class ExecuteTests
 
     ''' <summary>Shift+F5 → 対象店舗 → the second store checked, then F10 and F12; returns the message box's text.</summary>
     Private Shared Function SetStoreReadAndExecute(ByVal frm As CsvTransferForm) As String
-        Dim strMsg As String = Nothing
         Drive(frm, Stp(AddressOf Main, Sub(f) Press(frm, Keys.F5 Or Keys.Shift)),
               Stp(AddressOf Dialog(Of FrmH0791QFAA_設定), Sub(f) CType(f, FrmH0791QFAA_設定).btn店舗.PerformClick()),
               Stp(AddressOf Dialog(Of frm店舗選択), Sub(f)
                                                          gFrm店舗選択.lstTenpo.SetItemChecked(1, True)
                                                          gFrm店舗選択.btnOK.PerformClick()
                                                      End Sub),
-              Stp(AddressOf Dialog(Of FrmH0791QFAA_設定), Sub(f) f.Close()),
-              Stp(AddressOf Main, Sub(f) Press(frm, Keys.F10)),
-              Stp(AddressOf Main, Sub(f) Press(frm, Keys.F12)),
-              MsgStep(Sub(s) strMsg = s),
-              Stp(AddressOf Main, Sub(f)
-                                  End Sub))
-        Return strMsg
+              Stp(AddressOf Dialog(Of FrmH0791QFAA_設定), Sub(f) f.Close()))
+        Return ReadAndExecute(frm)
     End Function
 
     <Test>
