@@ -503,10 +503,9 @@ FncCSV_Data_処理_EXIT:
 
 		With gudtTNATZ(intline)
 			' A unit price not mapped from the file is its total divided by quantity, e.g. 600 / 4
-			' = 150; with no total either it comes from the product master. A zero quantity with a
-			' mapped total throws DivideByZeroException.
+			' = 150; with no total, or a zero quantity, it comes from the product master.
 			If DKINFLG = 0 Then
-				If DKEIFLG = 1 Then
+				If DKEIFLG = 1 AndAlso .mdecKOSU <> 0 Then
 					.mdecDKIN = .mdecDKEI / .mdecKOSU
 					DKINFLG = 1
 				Else
@@ -516,7 +515,7 @@ FncCSV_Data_処理_EXIT:
 			End If
 
 			If DKINSFLG = 0 Then
-				If DKEISFLG = 1 Then
+				If DKEISFLG = 1 AndAlso .mdecKOSU <> 0 Then
 					.mdecDKINS = .mdecDKEIS / .mdecKOSU
 					DKINSFLG = 1
 				Else
@@ -551,7 +550,7 @@ FncCSV_Data_処理_EXIT:
 
 			' UKIN and UKINS follow the same rules as DKIN and DKINS.
 			If UKINFLG = 0 Then
-				If UKEIFLG = 1 Then
+				If UKEIFLG = 1 AndAlso .mdecKOSU <> 0 Then
 					.mdecUKIN = .mdecUKEI / .mdecKOSU
 					UKINFLG = 1
 				Else
@@ -560,7 +559,7 @@ FncCSV_Data_処理_EXIT:
 			End If
 
 			If UKINSFLG = 0 Then
-				If UKEISFLG = 1 Then
+				If UKEISFLG = 1 AndAlso .mdecKOSU <> 0 Then
 					.mdecUKINS = .mdecUKEIS / .mdecKOSU
 					UKINSFLG = 1
 				Else

@@ -26,7 +26,7 @@ Public Class ReadTests
         Return gdtbMain.Select("JAN = " & intJan).First()
     End Function
 
-    ''' <summary>Default definition plus supplier (col 6, checked) and cost total (col 7).</summary>
+    ''' <summary>Default definition plus supplier (col 6, checked) and cost total (col 7); the last row has quantity 0.</summary>
     Private Shared Sub ReadJobDefinition()
         WriteDefinition(Function(d)
                             d.Xml仕入先 = Entry("仕入先", "0001", "006", "00001", "001", "0000", "0006", "1")
@@ -39,14 +39,17 @@ Public Class ReadTests
                    "9,20261201,1,4900000000003,1,500,90",
                    "1,20261301,1,4900000000004,1,500,200",
                    "1,20261201,1",
-                   "1,20261201,1,4999999999999,1,500,10")
+                   "1,20261201,1,4999999999999,1,500,10",
+                   "1,20261201,1,4900000000002,0,500,400")
     End Sub
 
     <Test>
     Public Sub F10_CountsRowsAndPricesThem()
         ReadJobDefinition()
         Dim frm = ReadWith(False)
-        Assert.That(Counts(frm), Iz.EqualTo({"6", "3", "2", "1"}))
+        Assert.That(Counts(frm), Iz.EqualTo({"7", "3", "3", "1"}))
+        ' quantity 0 with the cost total from the file: the unit price from the master, not total / 0
+        Assert.That({gudtTNATZ(7).mdecDKIN, gudtTNATZ(7).mdecDKEI}, Iz.EqualTo({200D, 400D}))
         ' store 1's own product row: supplier kept from the file, cost total from the file, sale price from the master
         Dim drw = Row(4900000000001)
         Assert.That({drw("SIIRE"), drw("DKEI"), drw("UKIN"), drw("UKEI")}, Iz.EqualTo({600, 100D, 140D, 420D}))
@@ -61,7 +64,7 @@ Public Class ReadTests
         Reset()
         ReadJobDefinition()
         frm = ReadWith(True)
-        Assert.That(Counts(frm), Iz.EqualTo({"6", "3", "0", "3"}))
+        Assert.That(Counts(frm), Iz.EqualTo({"7", "3", "0", "4"}))
         frm.Close()
     End Sub
 
