@@ -33,6 +33,8 @@ Partial Public Class CsvTransferForm
 		CntFP.cntsubFP_Disp(6)
 		CntFP.Refresh()
 
+		' Finally closes the reader also when a row throws.
+		Try
 		Do While objReadCSV.Peek <> -1
 			strReadCSV = objReadCSV.ReadLine()
 
@@ -86,8 +88,9 @@ Partial Public Class CsvTransferForm
 			CntFP.mcntFPintPbar(1) = intDataCo
 			CntFP.cntsubFP_Disp(6)
 		Loop
-
+		Finally
 		objReadCSV.Close()
+		End Try
 		OkCountLabel.Text = Format(gintOK_Co, "#,##0")
 		lblOKNG_Co.Text = Format(gintOKNG_Co, "#,##0")
 		NgCountLabel.Text = Format(gintNG_Co, "#,##0")
