@@ -117,14 +117,15 @@ Partial Public Class CsvTransferForm
                 .mintTNAERR(intCount) = CInt(rowDATA.Item("TNAERR"))
 
                 ' The date and time are stored as integers, yyyyMMdd and HHmmss, so 09:30:15
-                ' becomes 93015. Now() is read separately for each field, so near midnight the
-                ' date and time can come from different days.
-                .mintSETDATE(intCount) = CInt(Format(Now(), "yyyyMMdd"))
+                ' becomes 93015. Now() is read once for the row, so near midnight the date and
+                ' time still come from the same moment.
+                Dim dteNow As Date = Now()
+                .mintSETDATE(intCount) = CInt(Format(dteNow, "yyyyMMdd"))
                 .mintHENDATE(intCount) = 0
                 .mintDELDATE(intCount) = 0
 
-                .mintKOSDATE(intCount) = CInt(Format(Now(), "yyyyMMdd"))
-                .mintKOSTIME(intCount) = CInt(Format(Now(), "HHmmss"))
+                .mintKOSDATE(intCount) = CInt(Format(dteNow, "yyyyMMdd"))
+                .mintKOSTIME(intCount) = CInt(Format(dteNow, "HHmmss"))
                 .mintTNMTNO(intCount) = gintIni端末
                 .mstrPGMID(intCount) = gstrPGMID
 
