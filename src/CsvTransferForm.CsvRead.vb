@@ -77,12 +77,12 @@ Partial Public Class CsvTransferForm
 
 			' This is also true while intDataCo is 0 on header lines.
 			If intDataCo Mod 100 = 0 Then
-				OkCountLabel.Text = Format(gintOK_Co, "#,##0")
+				lblOK_Co.Text = Format(gintOK_Co, "#,##0")
 				lblOKNG_Co.Text = Format(gintOKNG_Co, "#,##0")
-				NgCountLabel.Text = Format(gintNG_Co, "#,##0")
-				OkCountLabel.Refresh()
+				lblNG_Co.Text = Format(gintNG_Co, "#,##0")
+				lblOK_Co.Refresh()
 				lblOKNG_Co.Refresh()
-				NgCountLabel.Refresh()
+				lblNG_Co.Refresh()
 			End If
 
 			CntFP.mcntFPintPbar(1) = intDataCo
@@ -91,12 +91,12 @@ Partial Public Class CsvTransferForm
 		Finally
 		objReadCSV.Close()
 		End Try
-		OkCountLabel.Text = Format(gintOK_Co, "#,##0")
+		lblOK_Co.Text = Format(gintOK_Co, "#,##0")
 		lblOKNG_Co.Text = Format(gintOKNG_Co, "#,##0")
-		NgCountLabel.Text = Format(gintNG_Co, "#,##0")
-		OkCountLabel.Refresh()
+		lblNG_Co.Text = Format(gintNG_Co, "#,##0")
+		lblOK_Co.Refresh()
 		lblOKNG_Co.Refresh()
-		NgCountLabel.Refresh()
+		lblNG_Co.Refresh()
 	End Function
 
 	Private Function FncCSV_Data_処理(strData As String, intLine As Integer) As Boolean

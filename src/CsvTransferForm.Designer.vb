@@ -14,7 +14,7 @@ Partial Class CsvTransferForm
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.lblRead_Co = New System.Windows.Forms.Label()
-        Me.OkCountLabel = New System.Windows.Forms.Label()
+        Me.lblOK_Co = New System.Windows.Forms.Label()
         Me.lblOKNG_Co = New System.Windows.Forms.Label()
         Me.lblSyori_Co = New System.Windows.Forms.Label()
         Me.Label6 = New System.Windows.Forms.Label()
@@ -28,11 +28,11 @@ Partial Class CsvTransferForm
         Me.Label1 = New System.Windows.Forms.Label()
         Me.txtRead_File = New System.Windows.Forms.TextBox()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.ErrorOnButton = New System.Windows.Forms.RadioButton()
+        Me.rbnERROn = New System.Windows.Forms.RadioButton()
         Me.rbnERROff = New System.Windows.Forms.RadioButton()
         Me.lblヘッド = New System.Windows.Forms.Label()
         Me.lbl種別 = New System.Windows.Forms.Label()
-        Me.NgCountLabel = New System.Windows.Forms.Label()
+        Me.lblNG_Co = New System.Windows.Forms.Label()
         Me.Label10 = New System.Windows.Forms.Label()
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
@@ -119,18 +119,18 @@ Partial Class CsvTransferForm
         Me.lblRead_Co.Text = "0 "
         Me.lblRead_Co.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
-        'OkCountLabel
+        'lblOK_Co
         '
-        Me.OkCountLabel.BackColor = System.Drawing.Color.White
-        Me.OkCountLabel.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-        Me.OkCountLabel.Font = New System.Drawing.Font("MS UI Gothic", 14.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.OkCountLabel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer))
-        Me.OkCountLabel.Location = New System.Drawing.Point(540, 300)
-        Me.OkCountLabel.Name = "OkCountLabel"
-        Me.OkCountLabel.Size = New System.Drawing.Size(124, 28)
-        Me.OkCountLabel.TabIndex = 15
-        Me.OkCountLabel.Text = "0 "
-        Me.OkCountLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lblOK_Co.BackColor = System.Drawing.Color.White
+        Me.lblOK_Co.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.lblOK_Co.Font = New System.Drawing.Font("MS UI Gothic", 14.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.lblOK_Co.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.lblOK_Co.Location = New System.Drawing.Point(540, 300)
+        Me.lblOK_Co.Name = "lblOK_Co"
+        Me.lblOK_Co.Size = New System.Drawing.Size(124, 28)
+        Me.lblOK_Co.TabIndex = 15
+        Me.lblOK_Co.Text = "0 "
+        Me.lblOK_Co.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'lblOKNG_Co
         '
@@ -275,7 +275,7 @@ Partial Class CsvTransferForm
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.ErrorOnButton)
+        Me.GroupBox1.Controls.Add(Me.rbnERROn)
         Me.GroupBox1.Controls.Add(Me.rbnERROff)
         Me.GroupBox1.Font = New System.Drawing.Font("MS UI Gothic", 14.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.GroupBox1.Location = New System.Drawing.Point(96, 456)
@@ -285,16 +285,16 @@ Partial Class CsvTransferForm
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "エラー明細処理"
         '
-        'ErrorOnButton
+        'rbnERROn
         '
-        Me.ErrorOnButton.AutoSize = True
-        Me.ErrorOnButton.Location = New System.Drawing.Point(408, 28)
-        Me.ErrorOnButton.Name = "ErrorOnButton"
-        Me.ErrorOnButton.Size = New System.Drawing.Size(352, 23)
-        Me.ErrorOnButton.TabIndex = 1
-        Me.ErrorOnButton.TabStop = True
-        Me.ErrorOnButton.Text = "エラーとして棚卸処理（致命的エラーは除く）"
-        Me.ErrorOnButton.UseVisualStyleBackColor = True
+        Me.rbnERROn.AutoSize = True
+        Me.rbnERROn.Location = New System.Drawing.Point(408, 28)
+        Me.rbnERROn.Name = "rbnERROn"
+        Me.rbnERROn.Size = New System.Drawing.Size(352, 23)
+        Me.rbnERROn.TabIndex = 1
+        Me.rbnERROn.TabStop = True
+        Me.rbnERROn.Text = "エラーとして棚卸処理（致命的エラーは除く）"
+        Me.rbnERROn.UseVisualStyleBackColor = True
         '
         'rbnERROff
         '
@@ -331,18 +331,18 @@ Partial Class CsvTransferForm
         Me.lbl種別.Text = "商品CSVファイル"
         Me.lbl種別.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'NgCountLabel
+        'lblNG_Co
         '
-        Me.NgCountLabel.BackColor = System.Drawing.Color.White
-        Me.NgCountLabel.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-        Me.NgCountLabel.Font = New System.Drawing.Font("MS UI Gothic", 14.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.NgCountLabel.ForeColor = System.Drawing.Color.Red
-        Me.NgCountLabel.Location = New System.Drawing.Point(540, 356)
-        Me.NgCountLabel.Name = "NgCountLabel"
-        Me.NgCountLabel.Size = New System.Drawing.Size(124, 28)
-        Me.NgCountLabel.TabIndex = 43
-        Me.NgCountLabel.Text = "0 "
-        Me.NgCountLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lblNG_Co.BackColor = System.Drawing.Color.White
+        Me.lblNG_Co.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.lblNG_Co.Font = New System.Drawing.Font("MS UI Gothic", 14.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.lblNG_Co.ForeColor = System.Drawing.Color.Red
+        Me.lblNG_Co.Location = New System.Drawing.Point(540, 356)
+        Me.lblNG_Co.Name = "lblNG_Co"
+        Me.lblNG_Co.Size = New System.Drawing.Size(124, 28)
+        Me.lblNG_Co.TabIndex = 43
+        Me.lblNG_Co.Text = "0 "
+        Me.lblNG_Co.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'Label10
         '
@@ -362,7 +362,7 @@ Partial Class CsvTransferForm
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
         Me.ClientSize = New System.Drawing.Size(1013, 713)
         Me.ControlBox = False
-        Me.Controls.Add(Me.NgCountLabel)
+        Me.Controls.Add(Me.lblNG_Co)
         Me.Controls.Add(Me.Label10)
         Me.Controls.Add(Me.lblヘッド)
         Me.Controls.Add(Me.lbl種別)
@@ -379,7 +379,7 @@ Partial Class CsvTransferForm
         Me.Controls.Add(Me.lblSyori_Co)
         Me.Controls.Add(Me.Label6)
         Me.Controls.Add(Me.lblOKNG_Co)
-        Me.Controls.Add(Me.OkCountLabel)
+        Me.Controls.Add(Me.lblOK_Co)
         Me.Controls.Add(Me.lblRead_Co)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.Label3)
@@ -409,7 +409,7 @@ Partial Class CsvTransferForm
     Friend WithEvents Label3 As Label
     Friend WithEvents Label4 As Label
     Friend WithEvents lblRead_Co As Label
-    Friend WithEvents OkCountLabel As Label
+    Friend WithEvents lblOK_Co As Label
     Friend WithEvents lblOKNG_Co As Label
     Friend WithEvents lblSyori_Co As Label
     Friend WithEvents Label6 As Label

@@ -338,14 +338,14 @@ Partial Public Class CsvTransferForm
         'フレーム内の初期化
         Me.lblRead_Co.Text = ""
 
-        Me.OkCountLabel.Text = ""
+        Me.lblOK_Co.Text = ""
         Me.lblOKNG_Co.Text = ""
-        Me.NgCountLabel.Text = ""
+        Me.lblNG_Co.Text = ""
 
 
         Me.lblSyori_Co.Text = ""
 
-        Me.ErrorOnButton.Checked = True
+        Me.rbnERROn.Checked = True
 
         ' A leftover error file, for example from an earlier run, is flagged on screen.
         If System.IO.File.Exists(gstrNGFile) = True Then

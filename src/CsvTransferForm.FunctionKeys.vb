@@ -103,9 +103,9 @@ Partial Public Class CsvTransferForm
                     Call sub画面初期化()
                     Exit Sub
                 End If
-                OkCountLabel.Text = Format(gintOK_Co, "#0")
+                lblOK_Co.Text = Format(gintOK_Co, "#0")
                 lblOKNG_Co.Text = Format(gintOKNG_Co, "#0")
-                NgCountLabel.Text = Format(gintNG_Co, "#0")
+                lblNG_Co.Text = Format(gintNG_Co, "#0")
 
                 Fkey(1) = True
                 Fkey(3) = False
@@ -690,9 +690,9 @@ Partial Public Class CsvTransferForm
             Fs_READ.Close()
 
             Call FncCSV読込処理_GO()
-            OkCountLabel.Text = Format(gintOK_Co, "#0")
+            lblOK_Co.Text = Format(gintOK_Co, "#0")
             lblOKNG_Co.Text = Format(gintOKNG_Co, "#0")
-            NgCountLabel.Text = Format(gintNG_Co, "#0")
+            lblNG_Co.Text = Format(gintNG_Co, "#0")
 
             'ログ出力
             gobjCommDB.psbログ出力("読込処理正常件数 ," & Format(gintOK_Co, "#0") & "件")

@@ -14,11 +14,11 @@ Partial Public Class CsvTransferForm
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents txtRead_File As System.Windows.Forms.TextBox
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents ErrorOnButton As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnERROn As System.Windows.Forms.RadioButton
     Friend WithEvents rbnERROff As System.Windows.Forms.RadioButton
     Friend WithEvents lblヘッド As System.Windows.Forms.Label
     Friend WithEvents lbl種別 As System.Windows.Forms.Label
-    Friend WithEvents NgCountLabel As System.Windows.Forms.Label
+    Friend WithEvents lblNG_Co As System.Windows.Forms.Label
     Friend WithEvents Label10 As System.Windows.Forms.Label
 
     '------------------------------------------------------------------------------------------

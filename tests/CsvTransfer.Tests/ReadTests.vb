@@ -19,7 +19,7 @@ Public Class ReadTests
     End Function
 
     Private Shared Function Counts(ByVal frm As CsvTransferForm) As String()
-        Return {frm.lblRead_Co.Text, frm.OkCountLabel.Text, frm.lblOKNG_Co.Text, frm.NgCountLabel.Text}
+        Return {frm.lblRead_Co.Text, frm.lblOK_Co.Text, frm.lblOKNG_Co.Text, frm.lblNG_Co.Text}
     End Function
 
     Private Shared Function Row(ByVal intJan As Long) As DataRow
