@@ -111,8 +111,8 @@ Partial Public Class CsvTransferForm
 		astrItem = Split(strData, ",")
 		' A short row is marked error 9 before any field is read.
 		If astrItem.Length < gintMax_SITZMcolam Then
-			FncFncCSV_Data_Set(intLine, 92, "9")
-			FncFncCSV_Data_Set(intLine, 91, "全体長(" & astrItem.Length & ")")
+			FncCSV_Data_Set(intLine, 92, "9")
+			FncCSV_Data_Set(intLine, 91, "全体長(" & astrItem.Length & ")")
 			FncCSV_Data_処理 = False
 			GoTo FncCSV_Data_処理_EXIT
 		End If
@@ -187,10 +187,10 @@ FncCSV_Data_処理_EXIT:
 				Else
 					strData = "0"
 				End If
-				FncFncCSV_Data_Set(intLine, intXml, strData)
+				FncCSV_Data_Set(intLine, intXml, strData)
 			Else
-				FncFncCSV_Data_Set(intLine, 90, "1")
-				FncFncCSV_Data_Set(intLine, 91, strName & "(Nu)")
+				FncCSV_Data_Set(intLine, 90, "1")
+				FncCSV_Data_Set(intLine, 91, strName & "(Nu)")
 			End If
 		Else
 			' Checks run numeric, zero, then length; the first failure is reported as N, Z or B
@@ -198,18 +198,18 @@ FncCSV_Data_処理_EXIT:
 			If FncNumeric_check(strData, intNumeric) Then
 				If FncZero_check(strData, intZero, intNumeric) Then
 					If FncByte_check(strData, intByte, intNumeric) Then
-						FncFncCSV_Data_Set(intLine, intXml, strData)
+						FncCSV_Data_Set(intLine, intXml, strData)
 					Else
-						FncFncCSV_Data_Set(intLine, 90, "1")
-						FncFncCSV_Data_Set(intLine, 91, strName & "(B)")
+						FncCSV_Data_Set(intLine, 90, "1")
+						FncCSV_Data_Set(intLine, 91, strName & "(B)")
 					End If
 				Else
-					FncFncCSV_Data_Set(intLine, 90, "1")
-					FncFncCSV_Data_Set(intLine, 91, strName & "(Z)")
+					FncCSV_Data_Set(intLine, 90, "1")
+					FncCSV_Data_Set(intLine, 91, strName & "(Z)")
 				End If
 			Else
-				FncFncCSV_Data_Set(intLine, 90, "1")
-				FncFncCSV_Data_Set(intLine, 91, strName & "(N)")
+				FncCSV_Data_Set(intLine, 90, "1")
+				FncCSV_Data_Set(intLine, 91, strName & "(N)")
 			End If
 		End If
 	End Function
@@ -252,16 +252,16 @@ FncCSV_Data_処理_EXIT:
 		End If
 	End Function
 
-	Private Function FncFncCSV_Data_Set(intLine As Integer, intXml As Integer, strData As String) As Boolean
-		Dim strFildName As String, intCheck As Integer
-		FncFncCSV_Data_Set = True
+	Private Function FncCSV_Data_Set(intLine As Integer, intXml As Integer, strData As String) As Boolean
+		Dim strFieldName As String, intCheck As Integer
+		FncCSV_Data_Set = True
 
-		strFildName = ""
+		strFieldName = ""
 		intCheck = 0
 		' Codes 90 and up have no item definition: 90 sets the row error type, 91 appends a
 		' message, 92 marks the row as error 9.
 		If intXml < 90 Then
-			strFildName = gudt項目Data(intXml).strName.Trim
+			strFieldName = gudt項目Data(intXml).strName.Trim
 			intCheck = gudt項目Data(intXml).intCheck
 		End If
 
@@ -275,7 +275,7 @@ FncCSV_Data_処理_EXIT:
 							' Each failing check overwrites mintERR, so the code left is that of
 							' the last failing field in column order.
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mintTENPO & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mintTENPO & ")"
 						End If
 					End If
 				Case 3
@@ -290,7 +290,7 @@ FncCSV_Data_処理_EXIT:
 					If .mintKUBN = 1 Then
 					Else
 						.mintERR = 9
-						.mstrErr = .mstrErr & "," & strFildName & "(C)"
+						.mstrErr = .mstrErr & "," & strFieldName & "(C)"
 					End If
 
 				Case 7  'プログラム制御により、年月取得(ファイル　ヘッダ行より）
@@ -305,7 +305,7 @@ FncCSV_Data_処理_EXIT:
 						If FncDate_Check(.mintSDATE) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(DATE)"
+							.mstrErr = .mstrErr & "," & strFieldName & "(DATE)"
 						End If
 					End If
 				Case 11
@@ -314,7 +314,7 @@ FncCSV_Data_処理_EXIT:
 						' The time is compared as an HHMMSS number against 235959.
 						If .mintSTIME > 235959 Then
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(DATE)"
+							.mstrErr = .mstrErr & "," & strFieldName & "(DATE)"
 						End If
 					End If
 				Case 12
@@ -326,7 +326,7 @@ FncCSV_Data_処理_EXIT:
 						If FncTanto_Check(.mlngTANTO) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mlngTANTO & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mlngTANTO & ")"
 						End If
 					End If
 				Case 14
@@ -336,7 +336,7 @@ FncCSV_Data_処理_EXIT:
 						If FncSiire_Check(.mintSIIRE) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mintSIIRE & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mintSIIRE & ")"
 						End If
 					End If
 				Case 15
@@ -345,7 +345,7 @@ FncCSV_Data_処理_EXIT:
 						If FncMaker_Check(.mintMaker) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mintMaker & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mintMaker & ")"
 						End If
 					End If
 				Case 16
@@ -354,7 +354,7 @@ FncCSV_Data_処理_EXIT:
 						If FncBumon_Check(.mintBUMON) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mintBUMON & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mintBUMON & ")"
 						End If
 					End If
 				Case 17
@@ -364,7 +364,7 @@ FncCSV_Data_処理_EXIT:
 					If .mintITAK = 0 Or .mintITAK = 1 Then
 					Else
 						.mintERR = gintERRType
-						.mstrErr = .mstrErr & "," & strFildName & "(C)"
+						.mstrErr = .mstrErr & "," & strFieldName & "(C)"
 					End If
 
 				Case 19
@@ -372,7 +372,7 @@ FncCSV_Data_処理_EXIT:
 					If .mintTAXKUBN = 0 Or .mintTAXKUBN = 1 Or .mintTAXKUBN = 2 Or .mintTAXKUBN = 9 Then
 					Else
 						.mintERR = gintERRType
-						.mstrErr = .mstrErr & "," & strFildName & "(C)"
+						.mstrErr = .mstrErr & "," & strFieldName & "(C)"
 					End If
 				Case 20
 					.mdecKOSU = strData.Trim
@@ -395,7 +395,7 @@ FncCSV_Data_処理_EXIT:
 						If .mdecKOSU * .mdecDKIN = .mdecDKEI Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(C)"
+							.mstrErr = .mstrErr & "," & strFieldName & "(C)"
 						End If
 					End If
 				Case 26
@@ -404,7 +404,7 @@ FncCSV_Data_処理_EXIT:
 						If .mdecKOSU * .mdecDKINS = .mdecDKEIS Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(C)"
+							.mstrErr = .mstrErr & "," & strFieldName & "(C)"
 						End If
 					End If
 				Case 27
@@ -413,7 +413,7 @@ FncCSV_Data_処理_EXIT:
 						If .mdecKOSU * .mdecUKIN = .mdecUKEI Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(C)"
+							.mstrErr = .mstrErr & "," & strFieldName & "(C)"
 						End If
 					End If
 				Case 28
@@ -422,7 +422,7 @@ FncCSV_Data_処理_EXIT:
 						If .mdecKOSU * .mdecUKINS = .mdecUKEIS Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(C)"
+							.mstrErr = .mstrErr & "," & strFieldName & "(C)"
 						End If
 					End If
 
@@ -435,7 +435,7 @@ FncCSV_Data_処理_EXIT:
 						If FncSName_Check(8, .mintCOLONO) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mintCOLONO & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mintCOLONO & ")"
 						End If
 					End If
 				Case 40
@@ -445,7 +445,7 @@ FncCSV_Data_処理_EXIT:
 						If FncSName_Check(6, .mintSIZENO) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mintSIZENO & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mintSIZENO & ")"
 						End If
 					End If
 				Case 41
@@ -455,7 +455,7 @@ FncCSV_Data_処理_EXIT:
 						If FncSName_Check(3, .mintKISETU) Then
 						Else
 							.mintERR = gintERRType
-							.mstrErr = .mstrErr & "," & strFildName & "(" & .mintKISETU & ")"
+							.mstrErr = .mstrErr & "," & strFieldName & "(" & .mintKISETU & ")"
 						End If
 					End If
 				Case 42
@@ -481,10 +481,10 @@ FncCSV_Data_処理_EXIT:
 		Dim DKEISFLG As Integer
 		Dim UKEIFLG As Integer
 		Dim UKEISFLG As Integer
-		Dim SOUDKINFLG As Decimal
-		Dim SOUDKINSFLG As Decimal
-		Dim SOUUKINFLG As Decimal
-		Dim SOUUKINSFLG As Decimal
+		Dim SYOHNDKIN As Decimal
+		Dim SYOHNDKINS As Decimal
+		Dim SYOHNUKIN As Decimal
+		Dim SYOHNUKINS As Decimal
 
 
 		DKINFLG = gudt項目Data(21).intFlag
@@ -498,10 +498,10 @@ FncCSV_Data_処理_EXIT:
 
 		'商品マスタ項目順に入れる
 		With gobjSyohn.mudtSYOHN(0)
-			SOUDKINFLG = .mdecDKIN
-			SOUDKINSFLG = .mdecDKINS
-			SOUUKINFLG = .mdecUKIN
-			SOUUKINSFLG = .mdecUKINS
+			SYOHNDKIN = .mdecDKIN
+			SYOHNDKINS = .mdecDKINS
+			SYOHNUKIN = .mdecUKIN
+			SYOHNUKINS = .mdecUKINS
 		End With
 
 		With gudtTNATZ(intline)
@@ -512,7 +512,7 @@ FncCSV_Data_処理_EXIT:
 					.mdecDKIN = .mdecDKEI / .mdecKOSU
 					DKINFLG = 1
 				Else
-					.mdecDKIN = SOUDKINFLG
+					.mdecDKIN = SYOHNDKIN
 				End If
 
 			End If
@@ -522,7 +522,7 @@ FncCSV_Data_処理_EXIT:
 					.mdecDKINS = .mdecDKEIS / .mdecKOSU
 					DKINSFLG = 1
 				Else
-					.mdecDKINS = SOUDKINSFLG
+					.mdecDKINS = SYOHNDKINS
 				End If
 			End If
 			' DKIN still holds the master price but DKINS came from the file, so DKIN is
@@ -557,7 +557,7 @@ FncCSV_Data_処理_EXIT:
 					.mdecUKIN = .mdecUKEI / .mdecKOSU
 					UKINFLG = 1
 				Else
-					.mdecUKIN = SOUUKINFLG
+					.mdecUKIN = SYOHNUKIN
 				End If
 			End If
 
@@ -566,7 +566,7 @@ FncCSV_Data_処理_EXIT:
 					.mdecUKINS = .mdecUKEIS / .mdecKOSU
 					UKINSFLG = 1
 				Else
-					.mdecUKINS = SOUUKINSFLG
+					.mdecUKINS = SYOHNUKINS
 				End If
 			End If
 

@@ -187,7 +187,7 @@ Partial Public Class CsvTransferForm
     End Function
 
     Private Sub subXml_画面定義_Read()
-        Dim srXMLKome_open As StreamReader
+        Dim srXml画面定義 As StreamReader
         With gobjCommDB
             ' With system type 1 the definition file is looked for in the system directory first,
             ' then the application path. Otherwise only the application path is used.
@@ -201,10 +201,10 @@ Partial Public Class CsvTransferForm
             End If
         End With
         If System.IO.File.Exists(Me.mstrXml画面定義_File) = True Then
-            srXMLKome_open = New StreamReader(mstrXml画面定義_File, Shift_JIS)
+            srXml画面定義 = New StreamReader(mstrXml画面定義_File, Shift_JIS)
             Try
-                Me.mXml画面定義 = CType(serializer.Deserialize(srXMLKome_open), XmlData)
-                srXMLKome_open.Close()
+                Me.mXml画面定義 = CType(serializer.Deserialize(srXml画面定義), XmlData)
+                srXml画面定義.Close()
                 subXml_to_項目Data()
             Catch ex As Exception
                 With gobjCommDB
@@ -212,7 +212,7 @@ Partial Public Class CsvTransferForm
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
-                srXMLKome_open.Close()
+                srXml画面定義.Close()
                 Me.Close()
             End Try
         Else
@@ -276,12 +276,12 @@ Partial Public Class CsvTransferForm
         mXml画面定義.Xmlプリンター = ""
 
 
-        Dim srXMLKome_open As StreamWriter
+        Dim swXml画面定義 As StreamWriter
         ' Written with Shift_JIS so that the reader above, which uses the same encoding, can load
         ' it back.
-        srXMLKome_open = New StreamWriter(mstrXml画面定義_File, False, Shift_JIS)
-        serializer.Serialize(srXMLKome_open, mXml画面定義)
-        srXMLKome_open.Close()
+        swXml画面定義 = New StreamWriter(mstrXml画面定義_File, False, Shift_JIS)
+        serializer.Serialize(swXml画面定義, mXml画面定義)
+        swXml画面定義.Close()
 
     End Sub
 
@@ -423,7 +423,7 @@ Partial Public Class CsvTransferForm
         subＣｏｍｍａｎｄ項目定義変換処理(strArryData)
 
         ' gblnAutoRun is only ever set to True here, never back to False.
-        If gudtCommandData(1).mstrConnand = "1" Then
+        If gudtCommandData(1).mstrCommand = "1" Then
             gblnAutoRun = True
         End If
     End Sub

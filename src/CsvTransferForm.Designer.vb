@@ -8,7 +8,7 @@ Partial Class CsvTransferForm
     Private Sub InitializeComponent()
         Me.CntFP = New cntFkeyPanel.cntFkeyPanel()
         Me.lblMemo1 = New System.Windows.Forms.Label()
-        Me.CntHP = New cntHaedPanel.cntHeadPanel()
+        Me.CntHP = New cntHeadPanel.cntHeadPanel()
         Me.lbl処理区分 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
@@ -403,7 +403,7 @@ Partial Class CsvTransferForm
     End Sub
     Friend WithEvents CntFP As cntFkeyPanel.cntFkeyPanel
     Friend WithEvents lblMemo1 As Label
-    Friend WithEvents CntHP As cntHaedPanel.cntHeadPanel
+    Friend WithEvents CntHP As cntHeadPanel.cntHeadPanel
     Friend WithEvents lbl処理区分 As Label
     Friend WithEvents Label2 As Label
     Friend WithEvents Label3 As Label

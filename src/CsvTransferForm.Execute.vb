@@ -403,7 +403,7 @@ Partial Public Class CsvTransferForm
     End Sub
 
 
-    Private Function subPDFFile_Out() As Integer
+    Private Function FncPDFFile_Out() As Integer
         ' Both full-width and half-width spaces are removed from the title before it is used in
         ' the dialog title and the file name.
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"

@@ -74,7 +74,7 @@ Partial Public Class CsvTransferForm
                 Call CntFP.cntsubFP_Disp(5)
 
                 ' The report dialog is shown only when the PDF output returns 0.
-                intRst = subPDFFile_Out()
+                intRst = FncPDFFile_Out()
                 If intRst = 0 Then
                     gintPrintType = 3
                     Frm帳票印刷.ShowDialog()
@@ -83,7 +83,7 @@ Partial Public Class CsvTransferForm
 
             Case 8   '/* Ｆ8（ＵＳＥ）キー */
 
-                Call ExportCsv()
+                Call subCSV書出処理()
 
             Case 9   '/* Ｆ9（ＵＳＥ）キー */
 
@@ -412,7 +412,7 @@ Partial Public Class CsvTransferForm
             End If
 
             .mstrCSV_Read_File_Name = "*.CSV"
-            .mstrCSV_Raed_Name = "*.CSV"
+            .mstrCSV_Read_Name = "*.CSV"
 
             .mstrCSV_Read_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "_" & gstrPGMID & ".csv"
 
@@ -453,7 +453,7 @@ Partial Public Class CsvTransferForm
     End Function
 
     '機能：ＣＳＶ書出処理
-    Private Sub ExportCsv()
+    Private Sub subCSV書出処理()
         Dim strWrite_File_Name As String
         Dim intRtn As Integer
 

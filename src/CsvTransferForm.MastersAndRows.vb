@@ -54,15 +54,15 @@ Partial Public Class CsvTransferForm
         For intLoop = 0 To strData.GetUpperBound(0)
             Select Case intLoop
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
                 Case Else
             End Select
         Next intLoop
@@ -274,7 +274,7 @@ Partial Public Class CsvTransferForm
     '戻 り 値：成功（True),失敗(False)
     '----------------------------------------------------------------------
     Private Function FncTenpo_Check(ByVal intCD As Integer) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(0) As Object
         ' A code of 0 counts as not entered and passes without a lookup. The same rule applies in
         ' the other code checks.
@@ -284,10 +284,10 @@ Partial Public Class CsvTransferForm
             sKey(0) = intCD
             Dim drwFind As DataRow = gdtbTenpo.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     '----------------------------------------------------------------------
@@ -296,7 +296,7 @@ Partial Public Class CsvTransferForm
     '戻 り 値：成功（True),失敗(False)
     '----------------------------------------------------------------------
     Private Function FncBumon_Check(ByVal intCD As Integer) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(0) As Object
         If intCD = 0 Then
 
@@ -304,10 +304,10 @@ Partial Public Class CsvTransferForm
             sKey(0) = intCD
             Dim drwFind As DataRow = gdtbBumon.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     '----------------------------------------------------------------------
@@ -316,7 +316,7 @@ Partial Public Class CsvTransferForm
     '戻 り 値：成功（True),失敗(False)
     '----------------------------------------------------------------------
     Private Function FncMaker_Check(ByVal intCD As Integer) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(0) As Object
         If intCD = 0 Then
 
@@ -324,10 +324,10 @@ Partial Public Class CsvTransferForm
             sKey(0) = intCD
             Dim drwFind As DataRow = gdtbMaker.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     '----------------------------------------------------------------------
@@ -336,7 +336,7 @@ Partial Public Class CsvTransferForm
     '戻 り 値：成功（True),失敗(False)
     '----------------------------------------------------------------------
     Private Function FncClass_Check(ByVal intCD As Integer) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(0) As Object
         If intCD = 0 Then
 
@@ -344,10 +344,10 @@ Partial Public Class CsvTransferForm
             sKey(0) = intCD
             Dim drwFind As DataRow = gdtbClass.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     '----------------------------------------------------------------------
@@ -356,7 +356,7 @@ Partial Public Class CsvTransferForm
     '戻 り 値：成功（True),失敗(False)
     '----------------------------------------------------------------------
     Private Function FncSiire_Check(ByVal intCD As Integer) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(0) As Object
         If intCD = 0 Then
 
@@ -364,14 +364,14 @@ Partial Public Class CsvTransferForm
             sKey(0) = intCD
             Dim drwFind As DataRow = gdtbSiire.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     Private Function FncHinban_Check(ByVal intMaker As Integer, ByVal strHinban As String) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(1) As Object
         ' A blank part number passes without checking the maker. The lookup uses the trimmed text,
         ' so a master value with surrounding spaces will not match.
@@ -382,14 +382,14 @@ Partial Public Class CsvTransferForm
             sKey(1) = strHinban.Trim()
             Dim drwFind As DataRow = gdtbHinban.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     Private Function FncTanto_Check(ByVal lngCD As Long) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(0) As Object
         If lngCD = 0 Then
 
@@ -397,14 +397,14 @@ Partial Public Class CsvTransferForm
             sKey(0) = lngCD
             Dim drwFind As DataRow = gdtbTanto.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     Private Function FncSName_Check(ByVal intMain As Integer, ByVal intSub As Integer) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         Dim sKey(1) As Object
         ' Only a sub code of 0 skips the check. A main code is never checked on its own.
         If intSub = 0 Then
@@ -414,10 +414,10 @@ Partial Public Class CsvTransferForm
             sKey(1) = intSub
             Dim drwFind As DataRow = gdtbSname.Rows.Find(sKey)
             If drwFind Is Nothing Then
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
     '----------------------------------------------------------------------
@@ -538,7 +538,7 @@ Partial Public Class CsvTransferForm
     End Sub
 
     Private Function FncDate_Check(ByVal intdate As Integer) As Boolean
-        Dim blnRetumCode As Boolean = True
+        Dim blnReturnCode As Boolean = True
         If intdate = 0 Then
 
         Else
@@ -547,10 +547,10 @@ Partial Public Class CsvTransferForm
             ' counts as valid.
             If IsDate(Format(intdate, "0000/00/00")) Then
             Else
-                blnRetumCode = False
+                blnReturnCode = False
             End If
         End If
-        Return blnRetumCode
+        Return blnReturnCode
     End Function
 
 

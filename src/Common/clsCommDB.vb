@@ -31,7 +31,7 @@ Namespace clsCommDB
         Public mintTnatzSEQ_888 As Integer
         Public mstrMsg_1 As String
 
-        Public mstrCSV_Read_Title, mstrCSV_Read_Path, mstrCSV_Read_File_Name, mstrCSV_Raed_Name As String
+        Public mstrCSV_Read_Title, mstrCSV_Read_Path, mstrCSV_Read_File_Name, mstrCSV_Read_Name As String
         Public mintCSV_Read_Status As Integer
         Public mstrCSV_Write_Title, mstrCSV_Write_Path, mstrCSV_Write_Name As String
         Public mstrCSV_Write_Filter, mstrCSV_Write_Filter_Chk, mstrCSV_Write_File_Name As String
@@ -126,13 +126,13 @@ Namespace clsCommDB
             Using dlg As New OpenFileDialog
                 dlg.Title = mstrCSV_Read_Title
                 dlg.InitialDirectory = fncPath(mstrCSV_Read_Path & "")
-                dlg.Filter = "CSVファイル(" & mstrCSV_Raed_Name & ")|" & mstrCSV_Raed_Name
+                dlg.Filter = "CSVファイル(" & mstrCSV_Read_Name & ")|" & mstrCSV_Read_Name
                 dlg.CheckFileExists = False
                 If dlg.ShowDialog() <> DialogResult.OK Then
                     mintCSV_Read_Status = 3
                 ElseIf Not File.Exists(dlg.FileName) Then
                     mintCSV_Read_Status = 1
-                ElseIf Not UCase(Path.GetFileName(dlg.FileName)) Like UCase(mstrCSV_Raed_Name) Then
+                ElseIf Not UCase(Path.GetFileName(dlg.FileName)) Like UCase(mstrCSV_Read_Name) Then
                     mintCSV_Read_Status = 2
                 Else
                     mintCSV_Read_Status = 0

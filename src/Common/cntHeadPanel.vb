@@ -1,4 +1,4 @@
-Namespace cntHaedPanel
+Namespace cntHeadPanel
 
     ''' <summary>画面上部のヘッダーパネル。項目 0～9 (題名, PGMID, Ver, 店舗, 端末, 担当者)。</summary>
     Public Class cntHeadPanel

@@ -84,7 +84,7 @@ Public Module modGlobal
     End Structure
 
     Public Structure CommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     Public Structure 帳票ヘッダー項目Data
