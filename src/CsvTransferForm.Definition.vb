@@ -104,7 +104,6 @@ Partial Public Class CsvTransferForm
                 Fs_READ = System.IO.File.Open(gstrReadFile, FileMode.Open, FileAccess.ReadWrite)
                 Fs_READ.Close()
                 Dim sr As System.IO.StreamReader
-                Dim buffer As String
                 Dim intLine_Co As Integer
                 ' Lines are counted with the system default encoding, not Shift_JIS. An empty file
                 ' shows 0, or a negative number when the flags are set.
@@ -112,7 +111,7 @@ Partial Public Class CsvTransferForm
                 intLine_Co = 0
                 Do While sr.Peek() <> -1
                     intLine_Co = intLine_Co + 1
-                    buffer = sr.ReadLine
+                    sr.ReadLine()
                 Loop
                 ' The count shown excludes up to two non-data lines. gint1LineFlag and
                 ' gint2LineFlag are set in subXml_to_項目Data, so the screen definition must be read

@@ -412,7 +412,6 @@ Partial Public Class CsvTransferForm
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         Call gobjCommDB.pfcCSV_Write_Main()
-        Dim strPDF_File_Name As String = gobjCommDB.mstrCSV_Write_File_Name
 
         Dim intRET As Integer = gobjCommDB.mintCSV_Write_Status
         ' Status 0 selects message 29, 1 selects 21, 2 selects 22, and any other value selects 20.

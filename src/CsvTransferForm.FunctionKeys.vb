@@ -63,7 +63,6 @@ Partial Public Class CsvTransferForm
             Case 7   '/* Ｆ７（ＵＳＥ）キー */
 
                 Dim Frm帳票印刷 = New mFrmRptPrint
-                Dim intRst As Integer
 
                 '処理中表示
                 With gobjCommDB
@@ -74,8 +73,7 @@ Partial Public Class CsvTransferForm
                 Call CntFP.cntsubFP_Disp(5)
 
                 ' The report dialog is shown only when the PDF output returns 0.
-                intRst = FncPDFFile_Out()
-                If intRst = 0 Then
+                If FncPDFFile_Out() = 0 Then
                     gintPrintType = 3
                     Frm帳票印刷.ShowDialog()
                     Frm帳票印刷 = Nothing
@@ -232,8 +230,6 @@ Partial Public Class CsvTransferForm
                 Call CntFP.cntsubFP_Disp(1)
         End Select
 
-        e = 0
-
     End Sub
 
     Private Sub sub処理区分画面設定()
@@ -244,8 +240,6 @@ Partial Public Class CsvTransferForm
     Private Sub subHome_Key_Down(ByVal intTag As Integer)
         ' intTag indexes gudt項目Data. Its intColam is passed to the picker as the master kind, and
         ' only kind 14 is handled on return.
-        Dim KeyCode As Integer = gudt項目Data(intTag).intColam
-
         Dim objMasterGet As New frmMASTER_GET.mfrmMASTER_GET
         With objMasterGet
 
@@ -262,7 +256,7 @@ Partial Public Class CsvTransferForm
             .mlngInCond2_From = 0
             .mlngInCond2_To = 0
 
-            .mintInMaster = KeyCode
+            .mintInMaster = gudt項目Data(intTag).intColam
             .mintInKaisya = gintIni会社
 
             ' This stays True unless master 14 returns a selection, so subTANTO_Get runs its check
@@ -454,9 +448,6 @@ Partial Public Class CsvTransferForm
 
     '機能：ＣＳＶ書出処理
     Private Sub subCSV書出処理()
-        Dim strWrite_File_Name As String
-        Dim intRtn As Integer
-
         With gobjCommDB
             If .FncGET_MSG(26, 26) Then
                 CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -478,9 +469,7 @@ Partial Public Class CsvTransferForm
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strWrite_File_Name = gobjCommDB.mstrCSV_Write_File_Name
-        intRtn = gobjCommDB.mintCSV_Write_Status
-        Select Case intRtn
+        Select Case gobjCommDB.mintCSV_Write_Status
             Case 0  'ＯＫ
                 If fncCSV_Write_Head() = True Then
                     If fncCSV_Write_Item() = True Then

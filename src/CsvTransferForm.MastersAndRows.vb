@@ -426,24 +426,17 @@ Partial Public Class CsvTransferForm
     '戻 り 値：なし
     '----------------------------------------------------------------------
     Private Sub subBUMON_Data_GET(ByVal intline As Integer)
-        Dim intBUMON As Integer
-        intBUMON = gudtTNATZ(intline).mintBUMON
-
         With gobjBumon
             ' gobjBumon is shared with FncTAX_Comp and is cleared on each lookup, so values must
             ' be read from mudtBUMON before the next lookup.
             Call .sub部門_Clear_All()
             .mudtBUMON(0).mintKAISYA = gintIni会社
-            .mudtBUMON(0).mintCD = intBUMON
+            .mudtBUMON(0).mintCD = gudtTNATZ(intline).mintBUMON
             If .fnc部門_get() = True Then
                 ' When the department is found, the line's tax kind is replaced by the
                 ' department's SIRTAX whatever it held. When the department is not found, the
                 ' value is left as read.
-                If gudtTNATZ(intline).mintTAXKUBN = 9 Then
-                    gudtTNATZ(intline).mintTAXKUBN = .mudtBUMON(0).mintSIRTAX
-                Else
-                    gudtTNATZ(intline).mintTAXKUBN = .mudtBUMON(0).mintSIRTAX
-                End If
+                gudtTNATZ(intline).mintTAXKUBN = .mudtBUMON(0).mintSIRTAX
             End If
         End With
 
@@ -455,16 +448,11 @@ Partial Public Class CsvTransferForm
     '戻 り 値：なし
     '----------------------------------------------------------------------
     Private Sub subSyohn_Data_GET(ByVal intLine As Integer)
-        Dim intTenpo As Integer
-        Dim lngJan As Long
-
-        intTenpo = gudtTNATZ(intLine).mintTENPO
-        lngJan = gudtTNATZ(intLine).mlngJAN
         With gobjSyohn
             Call .sub商品_Clear_All()
             .mudtSYOHN(0).mintKAISYA = gintIni会社
-            .mudtSYOHN(0).mintTENPO = intTenpo
-            .mudtSYOHN(0).mlngCD = lngJan
+            .mudtSYOHN(0).mintTENPO = gudtTNATZ(intLine).mintTENPO
+            .mudtSYOHN(0).mlngCD = gudtTNATZ(intLine).mlngJAN
             ' If the store-specific product is not found, the lookup is retried with TENPO 0. If
             ' neither is found, the line is left as read.
             If .fnc商品_get() = False Then
@@ -578,11 +566,7 @@ Partial Public Class CsvTransferForm
             End If
         End With
         ' blnTAX selects the inclusive calculation (subTAXIN) or the exclusive one (subTAXOut).
-        If blnTAX Then
-            Return FncTaxSyori(intDATE, intTAXNO, intTAXKUBN, mintHasu, True, decSou)
-        Else
-            Return FncTaxSyori(intDATE, intTAXNO, intTAXKUBN, mintHasu, False, decSou)
-        End If
+        Return FncTaxSyori(intDATE, intTAXNO, intTAXKUBN, mintHasu, blnTAX, decSou)
 
     End Function
 

@@ -121,8 +121,6 @@ Partial Public Class CsvTransferForm
                 ' A stored value of zero is treated as 100.
                 If gintTADENGYO = 0 Then
                     gintTADENGYO = 100
-                Else
-                    gintTADENGYO = gintTADENGYO
                 End If
 
             End If
@@ -358,7 +356,7 @@ Partial Public Class CsvTransferForm
     End Sub
 
     ''' <summary>
-    ''' Key codes 112 to 135 are F1 to F24, so subtracting 111 gives the panel index 1 to 24.
+    ''' F1 to F24 give the panel index 1 to 24.
     ''' </summary>
     Private Sub FrmH0791QFA_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
@@ -370,12 +368,12 @@ Partial Public Class CsvTransferForm
         If eventArgs.KeyCode = System.Windows.Forms.Keys.ShiftKey Then
             'SHIFTキーなら、ファンクションキーメニューを出力
             CntFP.cntsubFP_Disp(2)
-        ElseIf eventArgs.KeyCode >= 112 And eventArgs.KeyCode <= 135 Then
+        ElseIf eventArgs.KeyCode >= Keys.F1 And eventArgs.KeyCode <= Keys.F24 Then
             'F1～F24の押下なら
             'ファンクションキーが押されたことを知らせる。
 
             'ファンクションキーアクティブ判定
-            CntFP.cntFkey_Down_Chk(eventArgs.KeyCode - 111)
+            CntFP.cntFkey_Down_Chk(eventArgs.KeyCode - Keys.F1 + 1)
         ElseIf eventArgs.KeyCode = System.Windows.Forms.Keys.Home Then
             'home
         End If
