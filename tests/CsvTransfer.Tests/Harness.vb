@@ -152,10 +152,6 @@ Friend Module Harness
         End Using
         Return dtb
     End Function
-
-    Public Function CallPrivate(ByVal frm As Object, ByVal strName As String, ByVal ParamArray args() As Object) As Object
-        Return frm.GetType().GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, args)
-    End Function
 End Module
 
 Friend Module FileDialogs
